@@ -13,7 +13,7 @@ Partial Public NotInheritable Class ThisAddIn
 	Private oStartUpWindow As SingleLineWindow
 	Private sLogText As String = ""
 	Private sEpochFullFileName As String
-	Private iLicenseStatus As String = 0 '0 Trial / 1 Expired / 2 Beta / 3 Valid license
+	Friend iLicenseStatus As String = 0 '0 Trial / 1 Expired / 2 Beta / 3 Valid license
 	Private Sub TraverseFolders(ByRef oSender As BackgroundWorker, ByRef oFolders As Outlook.Folders, Optional sFolderNameOrig As String = Nothing)
 		Dim bRoot As Boolean
 		If IsNothing(sFolderNameOrig) = True Then
@@ -240,7 +240,7 @@ Partial Public NotInheritable Class ThisAddIn
 	End Sub
 	Public Enum FindTaskTypes
 		CurrentFolder
-		AllFolders
+		AllItems
 	End Enum
 	Public Sub FindTaskRelated(FindTaskType As FindTaskTypes)
 		Dim oOutput, oItemSubject, sStatement As String
