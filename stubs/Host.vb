@@ -175,9 +175,15 @@ Namespace StandIn
                 Case "folder"
                     Dim iSpace = sRest.LastIndexOf(" "c)
                     Dim sPath = sRest.Substring(0, iSpace)
-                    Dim oParent = FindFolder(sPath.Substring(0, sPath.LastIndexOf("/"c)))
+                    Dim iSlash = sPath.LastIndexOf("/"c)
                     Dim oType = If(sRest.Substring(iSpace + 1) = "task", Outlook.OlItemType.olTaskItem, Outlook.OlItemType.olMailItem)
-                    oParent.Folders.Add(New Outlook.Folder(sPath.Substring(sPath.LastIndexOf("/"c) + 1), oType, oParent, Application))
+                    If iSlash < 0 Then
+                        ' A store of its own, such as an archive, with no account.
+                        oSession.Folders.Add(New Outlook.Folder(sPath, oType, oSession, Application))
+                    Else
+                        Dim oParent = FindFolder(sPath.Substring(0, iSlash))
+                        oParent.Folders.Add(New Outlook.Folder(sPath.Substring(iSlash + 1), oType, oParent, Application))
+                    End If
                 Case "contact"
                     If oSession.AddressLists.Count = 0 Then oSession.AddressLists.Add(New Outlook.AddressList)
                     Dim oEntry As New Outlook.AddressEntry With {.Name = aParts(0), .Address = aParts(1)}

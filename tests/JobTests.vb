@@ -1,0 +1,105 @@
+Imports Microsoft.Win32
+Imports Xunit
+
+''' <summary>One test a job of shared/JOBS.md, run as a person runs it from the host.</summary>
+<Collection("Outlook")>
+Public Class JobTests
+    Private ReadOnly Outlook As AddInSession
+
+    Public Sub New(oSession As AddInSession)
+        Outlook = oSession
+    End Sub
+
+    <Fact>
+    Public Sub Job01_StartupWatchesEveryTaskFolderAndStoresTheInstallTime()
+        For Each sFolder In {"me@corp.com/Tasks", "me@corp.com/Project Alpha", "me@corp.com/Project Alpha/Sub Tasks", "team@corp.com/Tasks"}
+            Dim sStore = sFolder.Split("/"c)(0)
+            Assert.Contains("sent from " & sStore & " to bob@corp.com: NEW: Scan " & sFolder, Outlook.Run("task " & sFolder & "|Scan " & sFolder & "|bob@corp.com"))
+        Next
+        Assert.NotNull(Registry.GetValue(sLicenseRegistyFolder, sInstallTimestampRegistyKeyName, Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub Job02_NewTaskIsMailedToItsDelegates()
+        Dim sShown = Outlook.Run("task me@corp.com/Tasks|Job two|me@corp.com, bob@corp.com, carol.jones@corp.com")
+        Assert.Contains("sent from me@corp.com to ; bob@corp.com; carol.jones@corp.com: NEW: Job two", sShown)
+        Assert.Contains("Status: NOT STARTED", sShown)
+        Assert.Contains("Assigned: me@corp.com, bob@corp.com, carol.jones@corp.com", sShown)
+        Assert.Contains("attached: Job two", sShown)
+        Assert.DoesNotContain("Priority", sShown)
+        Assert.DoesNotContain("Due date", sShown)
+    End Sub
+
+    <Fact>
+    Public Sub Job03_NewTaskFromTheExplorerTakesTheSelectedMessage()
+        Assert.Contains("opened: RE: [PA-0001] Budget review", Outlook.Run("select me@corp.com/Inbox 1", "click New Task with Attachment"))
+        Assert.Matches("saved: \[T-\d{4}\] RE: \[PA-0001\] Budget review", Outlook.Run("click Save & Close"))
+    End Sub
+
+    <Fact>
+    Public Sub Job04_FindRelatedSearchesTheIdsAndTheSubject()
+        Assert.Contains("search olSearchScopeAllOutlookItems: ""PA-0001"" OR ""Budget review""", Outlook.Run("select me@corp.com/Inbox 1", "click Find Related"))
+        Assert.Contains("search olSearchScopeCurrentFolder: ""PA-0001"" OR ""Budget review""", Outlook.Run("click Find in Folder"))
+        Outlook.Run("open me@corp.com/Inbox 1")
+        Assert.Contains("search olSearchScopeAllOutlookItems: ""PA-0001"" OR ""Budget review""", Outlook.Run("click Find Related"))
+    End Sub
+
+    <Fact>
+    Public Sub Job05_AddIdNumbersAfterTheHighestIdInTheFolder()
+        Outlook.Open("me@corp.com/Project Alpha", "Plan launch")
+        Assert.Contains("saved: [PA-0013] Plan launch", Outlook.Run("click Add ID", "click Save & Close"))
+    End Sub
+
+    <Fact>
+    Public Sub Job06_EditDelegatesOpensTheCategoriesDialog()
+        Outlook.Run("task me@corp.com/Tasks|Job six|Bob")
+        Outlook.Open("me@corp.com/Tasks", "Job six")
+        Assert.Contains("categories dialog: Job six [Bob]", Outlook.Run("click Edit Delegates", "click Save & Close"))
+    End Sub
+
+    <Fact>
+    Public Sub Job07_NameBoxFindsAndAssignsADelegate()
+        Outlook.Run("task me@corp.com/Tasks|Job seven|me@corp.com")
+        Outlook.Open("me@corp.com/Tasks", "Job seven")
+        Assert.Contains("DelegateNamesComboBox ""Name:"": bob | list: bob@corp.com", Outlook.Run("type bob", "ribbon"))
+        Assert.Contains("DelegateSearchInfoLabel ""Choose from the list""", Outlook.Run("ribbon"))
+        Assert.Contains("DelegateSearchInfoLabel ""Type in another name""", Outlook.Run("type bob@corp.com", "ribbon"))
+        Outlook.Run("click Save & Close")
+        Assert.Contains("Job seven [bob@corp.com,me@corp.com]", Outlook.Run("show me@corp.com/Tasks"))
+        Assert.Contains(Outlook.Host.Application.Session.Categories, Function(c) c.Name = "bob@corp.com")
+    End Sub
+
+    <Fact>
+    Public Sub Job08_SaveAndCloseMailsTheUpdate()
+        Outlook.Run("task me@corp.com/Tasks|Job eight|bob@corp.com")
+        Outlook.Open("me@corp.com/Tasks", "Job eight")
+        Dim sShown = Outlook.Run("set Subject Job eight done", "click Save & Close")
+        Assert.Contains("saved: Job eight done", sShown)
+        Assert.Contains("closed: Job eight done", sShown)
+        Assert.Contains("sent from me@corp.com to bob@corp.com: UPD: Job eight done", sShown)
+    End Sub
+
+    <Fact>
+    Public Sub Job09_BuyLicenseSendsThePurchaseRequestOnOk()
+        Assert.Contains("message: License will be valid for and sent to this email address:   me@corp.com [OK/Cancel]", Outlook.Run("click Buy License"))
+        Dim sShown = Outlook.Run("OK")
+        Assert.Contains("sent from me@corp.com to info@vendor.example: Delegator license purchase request", sShown)
+        Assert.Contains("message: Payment link request has been sent from account: me@corp.com", sShown)
+        Outlook.Run("OK")
+    End Sub
+
+    <Fact>
+    Public Sub Job10_ValidateLicenseShowsTheServersRefusalAndStoresNothing()
+        Assert.Contains("[Yes/No]", Outlook.Run("select me@corp.com/Inbox 1", "click Validate License"))
+        Assert.Contains("message: ERROR: License key not valid [OK]", Outlook.Run("Yes"))
+        Outlook.Run("OK")
+        Assert.Null(Registry.GetValue(sLicenseRegistyFolder, sLicenseRegistyKeyName, Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub Job11_TrialLeavesEveryControlOn()
+        Assert.DoesNotContain("disabled", Outlook.Run("select me@corp.com/Inbox", "ribbon"))
+        Outlook.Open("me@corp.com/Project Alpha", "[PA-0007] Kickoff")
+        Assert.DoesNotContain("disabled", Outlook.Run("ribbon", "click Save & Close"))
+    End Sub
+End Class
