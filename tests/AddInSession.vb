@@ -47,11 +47,10 @@ Public Class AddInSession
         Return String.Concat(aLines.Select(Function(sLine) Host.Execute(sLine)))
     End Function
 
-    ''' <summary>Opens the folder's item with that subject.</summary>
-    Public Function Open(sFolder As String, sSubject As String) As String
+    ''' <summary>The folder's path and the number of its item with that subject, for select and open.</summary>
+    Public Function Item(sFolder As String, sSubject As String) As String
         Dim aItems = Run("show " & sFolder).Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
-        Dim sItem = aItems.First(Function(s) s.Substring(s.IndexOf(" ") + 1).StartsWith(sSubject & " ["))
-        Return Run("open " & sFolder & " " & sItem.Split("."c)(0))
+        Return sFolder & " " & aItems.First(Function(s) s.Substring(s.IndexOf(" ") + 1).StartsWith(sSubject & " [")).Split("."c)(0)
     End Function
 
     ''' <summary>Runs the add-in's own EncryptString, as it stores the install time.</summary>

@@ -46,21 +46,21 @@ Public Class JobTests
 
     <Fact>
     Public Sub Job05_AddIdNumbersAfterTheHighestIdInTheFolder()
-        Outlook.Open("me@corp.com/Project Alpha", "Plan launch")
+        Outlook.Run("open " & Outlook.Item("me@corp.com/Project Alpha", "Plan launch"))
         Assert.Contains("saved: [PA-0013] Plan launch", Outlook.Run("click Add ID", "click Save & Close"))
     End Sub
 
     <Fact>
     Public Sub Job06_EditDelegatesOpensTheCategoriesDialog()
         Outlook.Run("task me@corp.com/Tasks|Job six|Bob")
-        Outlook.Open("me@corp.com/Tasks", "Job six")
+        Outlook.Run("open " & Outlook.Item("me@corp.com/Tasks", "Job six"))
         Assert.Contains("categories dialog: Job six [Bob]", Outlook.Run("click Edit Delegates", "click Save & Close"))
     End Sub
 
     <Fact>
     Public Sub Job07_NameBoxFindsAndAssignsADelegate()
         Outlook.Run("task me@corp.com/Tasks|Job seven|me@corp.com")
-        Outlook.Open("me@corp.com/Tasks", "Job seven")
+        Outlook.Run("open " & Outlook.Item("me@corp.com/Tasks", "Job seven"))
         Assert.Contains("DelegateNamesComboBox ""Name:"": bob | list: bob@corp.com", Outlook.Run("type bob", "ribbon"))
         Assert.Contains("DelegateSearchInfoLabel ""Choose from the list""", Outlook.Run("ribbon"))
         Assert.Contains("DelegateSearchInfoLabel ""Type in another name""", Outlook.Run("type bob@corp.com", "ribbon"))
@@ -72,7 +72,7 @@ Public Class JobTests
     <Fact>
     Public Sub Job08_SaveAndCloseMailsTheUpdate()
         Outlook.Run("task me@corp.com/Tasks|Job eight|bob@corp.com")
-        Outlook.Open("me@corp.com/Tasks", "Job eight")
+        Outlook.Run("open " & Outlook.Item("me@corp.com/Tasks", "Job eight"))
         Dim sShown = Outlook.Run("set Subject Job eight done", "click Save & Close")
         Assert.Contains("saved: Job eight done", sShown)
         Assert.Contains("closed: Job eight done", sShown)
@@ -99,7 +99,7 @@ Public Class JobTests
     <Fact>
     Public Sub Job11_TrialLeavesEveryControlOn()
         Assert.DoesNotContain("disabled", Outlook.Run("select me@corp.com/Inbox", "ribbon"))
-        Outlook.Open("me@corp.com/Project Alpha", "[PA-0007] Kickoff")
+        Outlook.Run("open " & Outlook.Item("me@corp.com/Project Alpha", "[PA-0007] Kickoff"))
         Assert.DoesNotContain("disabled", Outlook.Run("ribbon", "click Save & Close"))
     End Sub
 End Class
