@@ -277,14 +277,11 @@ Namespace Microsoft.Office.Interop.Outlook
             MyBase.New(oApp, oFolder)
         End Sub
 
-        ''' <summary>Sends from the chosen account, else from the default (first) one.</summary>
+        ''' <summary>Sends from the chosen account, else from the default (first) one: one line, body lines and attachments after the subject.</summary>
         Public Sub Send()
             Dim oAccount = If(SendUsingAccount, oApplication.Session.Accounts.FirstOrDefault())
-            Host.Print("sent from " & oAccount?.DisplayName & " to " & [To] & ": " & Subject)
-            Host.Print("  " & Body.Replace(vbCrLf, vbLf & "  ").TrimEnd())
-            For Each oAttachment In Attachments
-                Host.Print("  attached: " & CType(oAttachment, OutlookItem).Subject)
-            Next
+            Dim aParts = Body.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries).Concat(Attachments.Select(Function(o) "attached: " & CType(o, OutlookItem).Subject))
+            Host.Print("sent from " & oAccount?.DisplayName & " to " & [To] & ": " & String.Join(" | ", {Subject}.Concat(aParts)))
         End Sub
     End Class
 
