@@ -226,8 +226,8 @@ Namespace StandIn
                     Dim oButton = Controls().OfType(Of RibbonButton)().First(Function(c) c.Name = sRest OrElse c.Label.Replace("&&", "&") = sRest)
                     If oButton.Enabled Then oButton.PerformClick() Else Print(sRest & " is disabled")
                 Case "type"
-                    Dim oBox = Controls().OfType(Of RibbonComboBox)().First()
-                    If oBox.Enabled Then oBox.Type(sRest) Else Print(oBox.Name & " is disabled")
+                    Dim oComboBox = Controls().OfType(Of RibbonComboBox)().First()
+                    If oComboBox.Enabled Then oComboBox.Type(sRest) Else Print(oComboBox.Name & " is disabled")
                 Case "show"
                     Dim iNumber = 0
                     For Each oItem As Outlook.OutlookItem In FindFolder(sRest).Items
@@ -238,8 +238,8 @@ Namespace StandIn
                     For Each oControl In Controls()
                         Dim sState = If(oControl.Enabled, "", " (disabled)") & If(oControl.Visible, "", " (hidden)")
                         If TypeOf oControl Is RibbonComboBox Then
-                            Dim oBox = CType(oControl, RibbonComboBox)
-                            sState &= ": " & oBox.Text & " | list: " & String.Join(", ", oBox.Items.Select(Function(i) i.Label))
+                            Dim oComboBox = CType(oControl, RibbonComboBox)
+                            sState &= ": " & oComboBox.Text & " | list: " & String.Join(", ", oComboBox.Items.Select(Function(i) i.Label))
                         End If
                         Print(oControl.Name & " """ & oControl.Label & """" & sState)
                     Next
