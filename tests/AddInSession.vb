@@ -53,6 +53,12 @@ Public Class AddInSession
         Return sFolder & " " & aItems.First(Function(s) s.Substring(s.IndexOf(" ") + 1).StartsWith(sSubject & " [")).Split("."c)(0)
     End Function
 
+    ''' <summary>Saves a new task in the store's Tasks folder and opens it.</summary>
+    Public Sub OpenNewTask(sSubject As String, sCategories As String)
+        Run("task me@corp.com/Tasks|" & sSubject & "|" & sCategories)
+        Run("open " & Item("me@corp.com/Tasks", sSubject))
+    End Sub
+
     ''' <summary>Runs the add-in's own EncryptString, as it stores the install time.</summary>
     Public Shared Function Encrypted(sText As String) As String
         Dim oAddIn = GetType(ThisAddIn).Assembly.GetType("Delegator.Globals").GetProperty("ThisAddIn", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)

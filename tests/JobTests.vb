@@ -52,15 +52,13 @@ Public Class JobTests
 
     <Fact>
     Public Sub Job06_EditDelegatesOpensTheCategoriesDialog()
-        Outlook.Run("task me@corp.com/Tasks|Job six|Bob")
-        Outlook.Run("open " & Outlook.Item("me@corp.com/Tasks", "Job six"))
+        Outlook.OpenNewTask("Job six", "Bob")
         Assert.Contains("categories dialog: Job six [Bob]", Outlook.Run("click Edit Delegates", "click Save & Close"))
     End Sub
 
     <Fact>
     Public Sub Job07_NameBoxFindsAndAssignsADelegate()
-        Outlook.Run("task me@corp.com/Tasks|Job seven|me@corp.com")
-        Outlook.Run("open " & Outlook.Item("me@corp.com/Tasks", "Job seven"))
+        Outlook.OpenNewTask("Job seven", "me@corp.com")
         Assert.Contains("DelegateNamesComboBox ""Name:"": bob | list: bob@corp.com", Outlook.Run("type bob", "ribbon"))
         Assert.Contains("DelegateSearchInfoLabel ""Choose from the list""", Outlook.Run("ribbon"))
         Assert.Contains("DelegateSearchInfoLabel ""Type in another name""", Outlook.Run("type bob@corp.com", "ribbon"))
@@ -71,8 +69,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub Job08_SaveAndCloseMailsTheUpdate()
-        Outlook.Run("task me@corp.com/Tasks|Job eight|bob@corp.com")
-        Outlook.Run("open " & Outlook.Item("me@corp.com/Tasks", "Job eight"))
+        Outlook.OpenNewTask("Job eight", "bob@corp.com")
         Dim sShown = Outlook.Run("set Subject Job eight done", "click Save & Close")
         Assert.Contains("saved: Job eight done", sShown)
         Assert.Contains("closed: Job eight done", sShown)

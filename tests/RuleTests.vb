@@ -18,8 +18,7 @@ Public Class RuleTests
 
     <Fact>
     Public Sub TaskMailShowsStatusUrgencyAndDueDate()
-        Outlook.Run("task me@corp.com/Tasks|Status check|")
-        Outlook.Run("open " & Outlook.Item("me@corp.com/Tasks", "Status check"))
+        Outlook.OpenNewTask("Status check", "")
         Dim sShown = Outlook.Run("set Categories bob@corp.com", "set Status Complete", "set Importance High", "set DueDate 2030-05-01", "click Save & Close")
         Assert.Contains("UPD: Status check", sShown)
         Assert.Contains("Status: COMPLETED", sShown)
@@ -54,8 +53,7 @@ Public Class RuleTests
 
     <Fact>
     Public Sub NameBoxListsExchangeAndPlainEntriesAndSaysWhenNothingMatches()
-        Outlook.Run("task me@corp.com/Tasks|Name box|bob@corp.com")
-        Outlook.Run("open " & Outlook.Item("me@corp.com/Tasks", "Name box"))
+        Outlook.OpenNewTask("Name box", "bob@corp.com")
         Assert.Contains("list: carol.jones@corp.com" & vbLf, Outlook.Run("type carol", "ribbon").Replace(vbCrLf, vbLf))
         Assert.Contains("list: Dave Room" & vbLf, Outlook.Run("type dave", "ribbon").Replace(vbCrLf, vbLf))
         Assert.Contains("DelegateSearchInfoLabel ""No matches found""", Outlook.Run("type zzz", "ribbon"))
