@@ -62,6 +62,7 @@ Partial Public NotInheritable Class ThisAddIn
 			Exit Sub
 		End If
 		oStartUpWindow.LogLineLabel.Text = sLogText
+		oStartUpWindow.Refresh()
 	End Sub
 
 	Private Sub TraverseFoldersLauncher()
@@ -73,7 +74,7 @@ Partial Public NotInheritable Class ThisAddIn
 		oStartUpWindow = New SingleLineWindow
 		oStartUpWindow.Show()
 		oStartUpWindow.Activate()
-		oBgWorker.RunWorkerAsync()
+		BgWorker_DoWork(oBgWorker, Nothing)
 	End Sub
 	Private Sub ThisAddIn_Startup() Handles Me.Startup
 		sEpochFullFileName = Environ("USERPROFILE") & "\delegatorepoch.txt"
@@ -228,7 +229,7 @@ Partial Public NotInheritable Class ThisAddIn
 			With sTaskItem
 				.Subject = .Subject & sEmailItem.Subject
 				Try
-					sBody = System.Text.Encoding.ASCII.GetString(sEmailItem.RTFBody)
+					sBody = sEmailItem.Body
 				Catch ex As Exception
 					sBody = sEmailItem.Body
 				End Try
@@ -280,7 +281,7 @@ Partial Public NotInheritable Class ThisAddIn
 		Next
 		Dim sSearchProhibitingCharsDimension As Integer = sSearchProhibitingCharsArray.GetUpperBound(0)
 		For i = 0 To sSearchProhibitingCharsDimension
-			oItemSubject = Replace(oItemSubject, sSearchProhibitingCharsArray(i), "")
+			oItemSubject = Replace(" " & oItemSubject, " " & sSearchProhibitingCharsArray(i), " ")
 		Next
 		oItemSubject = Replace(oItemSubject, """", """""")
 		oItemSubject = Trim(oItemSubject)
@@ -323,7 +324,7 @@ Partial Public NotInheritable Class ThisAddIn
 		For Each sOther In oCurrentItem.Parent.Items
 			If Left(sOther.Subject, Len(sInitials) + 2) = "[" & sInitials & "-" Then
 				sCounter = Right(sOther.Subject, Len(sOther.Subject) - Len(sInitials) - 2)
-				sCounter = Left(sCounter, InStr(1, sCounter, "]") - 1)
+				sCounter = Left(sCounter, InStr(1, sCounter & "]", "]") - 1)
 				If IsNumeric(sCounter) Then
 					iCounter = CLng(sCounter)
 					If iCounter > iMaxCounter Then
@@ -349,9 +350,11 @@ Partial Public NotInheritable Class ThisAddIn
 		Dim oCurrentItem As Object = oCurrentInspector.CurrentItem
 		Dim sDelimiter As String = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Control Panel\International", "sList", ",")
 		sDelegateName = LCase(Trim(sDelegateName))
-		If InStr(1, LCase(oCurrentItem.Categories), sDelegateName) > 0 Then
-			Exit Sub
-		End If
+		For Each sCategory As String In Split(LCase(oCurrentItem.Categories), sDelimiter)
+			If Trim(sCategory) = sDelegateName Then
+				Exit Sub
+			End If
+		Next
 		Dim bExistingDelegate As Boolean = False
 		Dim oSessionCategory As Outlook.Category
 		For Each oSessionCategory In Application.Session.Categories

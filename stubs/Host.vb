@@ -35,6 +35,10 @@ Namespace StandIn
             End SyncLock
         End Sub
 
+        Friend Shared Sub CheckThread()
+            If oCurrent.oInvoker.InvokeRequired Then Throw New InvalidOperationException("Outlook's object model was called from another thread")
+        End Sub
+
         Public Shared Sub Main(aArgs As String())
             Dim aProfile = aArgs.Skip(1).SelectMany(Function(sFile) IO.File.ReadAllLines(sFile)).ToList()
             If Not aProfile.Any(Function(sLine) sLine.StartsWith("account ")) Then
@@ -232,7 +236,7 @@ Namespace StandIn
                     Dim iNumber = 0
                     For Each oItem As Outlook.OutlookItem In FindFolder(sRest).Items
                         iNumber += 1
-                        Print(iNumber & ". " & oItem.Subject & " [" & oItem.Categories & "]")
+                        Print(iNumber & ". " & oItem.Subject & " [" & oItem.Categories & "]" & If(oItem.Body = "", "", " " & oItem.Body.Replace(vbCrLf, " | ")))
                     Next
                 Case "ribbon"
                     For Each oControl In Controls()

@@ -78,7 +78,7 @@ Namespace Microsoft.Office.Interop.Outlook
     Public Class Folder
         Public Property Name As String
         Public Property DefaultItemType As OlItemType
-        Public ReadOnly Property Items As Items
+        Private ReadOnly oItems As Items
         Public ReadOnly Property Folders As New Folders
         ''' <summary>The parent folder, or the NameSpace for a store's root.</summary>
         Public ReadOnly Property Parent As Object
@@ -87,8 +87,16 @@ Namespace Microsoft.Office.Interop.Outlook
             Name = sName
             DefaultItemType = oType
             Parent = oParent
-            Items = New Items(Me, oApplication)
+            oItems = New Items(Me, oApplication)
         End Sub
+
+        ''' <summary>Outlook refuses its objects to any thread but its own.</summary>
+        Public ReadOnly Property Items As Items
+            Get
+                Host.CheckThread()
+                Return oItems
+            End Get
+        End Property
     End Class
 
     Public Class Items

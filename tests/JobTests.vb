@@ -34,6 +34,8 @@ Public Class JobTests
     Public Sub Job03_NewTaskFromTheExplorerTakesTheSelectedMessage()
         Assert.Contains("opened: RE: [PA-0001] Budget review", Outlook.Run("select me@corp.com/Inbox 1", "click New Task with Attachment"))
         Assert.Matches("saved: \[T-\d{4}\] RE: \[PA-0001\] Budget review", Outlook.Run("click Save & Close"))
+        Outlook.Run("select me@corp.com/Inbox 1", "click New Task with Body", "set Subject Job three body", "click Save & Close")
+        Assert.Contains("Job three body [] Please check the budget." & vbLf, Outlook.Run("show me@corp.com/Tasks").Replace(vbCrLf, vbLf))
     End Sub
 
     <Fact>
