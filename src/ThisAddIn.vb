@@ -228,11 +228,7 @@ Partial Public NotInheritable Class ThisAddIn
 			Dim sBody As String
 			With sTaskItem
 				.Subject = .Subject & sEmailItem.Subject
-				Try
-					sBody = sEmailItem.Body
-				Catch ex As Exception
-					sBody = sEmailItem.Body
-				End Try
+				sBody = sEmailItem.Body
 				sTaskItem.Body = sBody
 			End With
 		End If

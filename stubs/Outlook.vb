@@ -236,13 +236,6 @@ Namespace Microsoft.Office.Interop.Outlook
             Return New MailItem(oApp, oFolder)
         End Function
 
-        ''' <summary>The body as rich text, the way Outlook hands it out.</summary>
-        Public ReadOnly Property RTFBody As Byte()
-            Get
-                Return System.Text.Encoding.ASCII.GetBytes("{\rtf1\ansi " & Body.Replace(vbCrLf, "\par ") & "}")
-            End Get
-        End Property
-
         Public Sub Display()
             oApplication.ActiveInspector = New Inspector(Me)
             oApplication.ActiveWindow = oApplication.ActiveInspector
