@@ -186,7 +186,7 @@ Public Class TaskRibbon
     Friend WithEvents DelegateSearchInfoLabel As Microsoft.Office.Tools.Ribbon.RibbonLabel
     Friend WithEvents SaveAndCloseBtn As Microsoft.Office.Tools.Ribbon.RibbonButton
 
-    Private Sub Ribbon1_Load(ByVal sender As System.Object, ByVal e As RibbonUIEventArgs) Handles MyBase.Load
+    Private Sub TaskRibbon_Load(ByVal sender As System.Object, ByVal e As RibbonUIEventArgs) Handles MyBase.Load
         ' Status 1 disables ID insertion, delegate editing and delegate search, while Find Related
         ' and Save & Close stay usable. The check runs once on Load, so a later status change does
         ' not reach an already loaded ribbon.
@@ -212,7 +212,7 @@ Public Class TaskRibbon
     ''' <summary>
     ''' QuickFindDelegate gets the info label along with the combo box, not just the typed text.
     ''' </summary>
-    Private Sub DelegateNamesComboBox_aaa(sender As Object, e As RibbonControlEventArgs) Handles DelegateNamesComboBox.TextChanged
+    Private Sub DelegateNamesComboBox_TextChanged(sender As Object, e As RibbonControlEventArgs) Handles DelegateNamesComboBox.TextChanged
         Globals.ThisAddIn.QuickFindDelegate(DelegateNamesComboBox, DelegateSearchInfoLabel)
     End Sub
 

@@ -18,7 +18,7 @@ Friend NotInheritable Class ThisRibbonCollection
         End Get
     End Property
     <System.Diagnostics.DebuggerNonUserCode()> _
-    Friend ReadOnly Property Ribbon1() As TaskRibbon
+    Friend ReadOnly Property TaskRibbon() As TaskRibbon
         Get
             Return Me.GetRibbon(Of TaskRibbon)()
         End Get
