@@ -54,9 +54,8 @@ Partial Public NotInheritable Class ThisAddIn
 		Dim oSender As BackgroundWorker
 		oSender = CType(sender, BackgroundWorker)
 		TraverseFolders(oSender, Application.Session.Folders)
-		sender = oSender
 	End Sub
-	Private Sub BgWorker_ProgessChanged(sender As Object, e As ProgressChangedEventArgs)
+	Private Sub BgWorker_ProgressChanged(sender As Object, e As ProgressChangedEventArgs)
 		If e.ProgressPercentage = 100 Then
 			oStartUpWindow.Close()
 			Exit Sub
@@ -69,7 +68,7 @@ Partial Public NotInheritable Class ThisAddIn
 		Dim oBgWorker As BackgroundWorker
 		oBgWorker = New BackgroundWorker
 		AddHandler oBgWorker.DoWork, AddressOf BgWorker_DoWork
-		AddHandler oBgWorker.ProgressChanged, AddressOf BgWorker_ProgessChanged
+		AddHandler oBgWorker.ProgressChanged, AddressOf BgWorker_ProgressChanged
 		oBgWorker.WorkerReportsProgress = True
 		oStartUpWindow = New SingleLineWindow
 		oStartUpWindow.Show()
