@@ -239,10 +239,10 @@ Partial Public NotInheritable Class ThisAddIn
 		AllItems
 	End Enum
 	Public Sub FindTaskRelated(FindTaskType As FindTaskTypes)
-		Dim oOutput, oItemSubject, sStatement As String
+		Dim sSearchTerm, sItemSubject, sStatement As String
 		sStatement = ""
 		Dim cSearchTerms As New Collection
-		Dim sSearchProhibitingCharsArray() As String = {"UPD:", "NEW:", "fwd:", "Fwd:", "FWD:", "fw:", "Fw:", "FW:", "re:", "Re:", "RE:"}
+		Dim sSubjectPrefixes() As String = {"UPD:", "NEW:", "fwd:", "Fwd:", "FWD:", "fw:", "Fw:", "FW:", "re:", "Re:", "RE:"}
 		Dim oCurrentItem
 		Dim oCurrentExplorer As Outlook.Explorer = Me.Application.ActiveExplorer
 		Dim oCurrentInspector As Outlook.Inspector
@@ -256,32 +256,32 @@ Partial Public NotInheritable Class ThisAddIn
 			End If
 			oCurrentItem = oCurrentSelection.Item(1)
 		End If
-		oItemSubject = oCurrentItem.Subject
-		Do While InStr(1, oItemSubject, "[") > 0
-			Dim iQuaterA, iQuaterB As Integer
-			iQuaterA = InStr(1, oItemSubject, "[")
-			iQuaterB = InStr(iQuaterA + 1, oItemSubject, "]")
-			If iQuaterA > 0 And iQuaterB > 0 Then
-				oOutput = Mid(oItemSubject, iQuaterA, iQuaterB - iQuaterA + 1)
-				oItemSubject = Replace(oItemSubject, oOutput, "")
-				oOutput = Replace(oOutput, "[", "")
-				oOutput = Replace(oOutput, "]", "")
-				cSearchTerms.Add(oOutput)
+		sItemSubject = oCurrentItem.Subject
+		Do While InStr(1, sItemSubject, "[") > 0
+			Dim iOpenBracket, iCloseBracket As Integer
+			iOpenBracket = InStr(1, sItemSubject, "[")
+			iCloseBracket = InStr(iOpenBracket + 1, sItemSubject, "]")
+			If iOpenBracket > 0 And iCloseBracket > 0 Then
+				sSearchTerm = Mid(sItemSubject, iOpenBracket, iCloseBracket - iOpenBracket + 1)
+				sItemSubject = Replace(sItemSubject, sSearchTerm, "")
+				sSearchTerm = Replace(sSearchTerm, "[", "")
+				sSearchTerm = Replace(sSearchTerm, "]", "")
+				cSearchTerms.Add(sSearchTerm)
 			Else
 				Exit Do
 			End If
 		Loop
-		For Each oOutput In cSearchTerms
-			sStatement = sStatement & """" & oOutput & """ OR "
+		For Each sSearchTerm In cSearchTerms
+			sStatement = sStatement & """" & sSearchTerm & """ OR "
 		Next
-		Dim sSearchProhibitingCharsDimension As Integer = sSearchProhibitingCharsArray.GetUpperBound(0)
-		For i = 0 To sSearchProhibitingCharsDimension
-			oItemSubject = Replace(" " & oItemSubject, " " & sSearchProhibitingCharsArray(i), " ")
+		Dim iLastPrefixIndex As Integer = sSubjectPrefixes.GetUpperBound(0)
+		For i = 0 To iLastPrefixIndex
+			sItemSubject = Replace(" " & sItemSubject, " " & sSubjectPrefixes(i), " ")
 		Next
-		oItemSubject = Replace(oItemSubject, """", """""")
-		oItemSubject = Trim(oItemSubject)
-		If oItemSubject.Length > 0 Then
-			sStatement = sStatement & """" & oItemSubject & """"
+		sItemSubject = Replace(sItemSubject, """", """""")
+		sItemSubject = Trim(sItemSubject)
+		If sItemSubject.Length > 0 Then
+			sStatement = sStatement & """" & sItemSubject & """"
 		Else
 			If sStatement.Length > 0 Then
 				sStatement = Left(sStatement, Len(sStatement) - 4)
