@@ -186,12 +186,12 @@ Partial Public NotInheritable Class ThisAddIn
 		oEpochFile.Close()
 	End Sub
 	Public Sub CreateNewTask(AttachType As Integer)
-		Dim sTaskItem, sEmailItem As Object
-		sEmailItem = Nothing
+		Dim oTaskItem, oEmailItem As Object
+		oEmailItem = Nothing
 
 		Dim oCurrentSelection As Outlook.Selection = Me.Application.ActiveExplorer.Selection
 		If oCurrentSelection.Count > 0 Then
-			sEmailItem = oCurrentSelection.Item(1)
+			oEmailItem = oCurrentSelection.Item(1)
 		End If
 		Dim oRootFolder As Outlook.Folder
 		Dim oTaskFolder As Outlook.Folder
@@ -212,26 +212,24 @@ Partial Public NotInheritable Class ThisAddIn
 			Exit Sub
 		End If
 		Try
-			sTaskItem = oTaskFolder.Items.Add()
+			oTaskItem = oTaskFolder.Items.Add()
 		Catch ex As Exception
 			MsgBox(ex.Message, MsgBoxStyle.Critical)
 			Exit Sub
 		End Try
-		If IsNothing(sEmailItem) = False And AttachType = 1 Then
-			With sTaskItem
-				.Subject = .Subject & sEmailItem.Subject
-				.Attachments.Add(sEmailItem)
+		If IsNothing(oEmailItem) = False And AttachType = 1 Then
+			With oTaskItem
+				.Subject = .Subject & oEmailItem.Subject
+				.Attachments.Add(oEmailItem)
 			End With
 		End If
-		If IsNothing(sEmailItem) = False And AttachType = 2 Then
-			Dim sBody As String
-			With sTaskItem
-				.Subject = .Subject & sEmailItem.Subject
-				sBody = sEmailItem.Body
-				sTaskItem.Body = sBody
+		If IsNothing(oEmailItem) = False And AttachType = 2 Then
+			With oTaskItem
+				.Subject = .Subject & oEmailItem.Subject
+				.Body = oEmailItem.Body
 			End With
 		End If
-		sTaskItem.Display()
+		oTaskItem.Display()
 		InsertTaskCounter()
 	End Sub
 	Public Enum FindTaskTypes
@@ -312,13 +310,13 @@ Partial Public NotInheritable Class ThisAddIn
 			iFirstSpace = InStr(sProjectName, " ")
 		Loop
 		sInitials = UCase(sInitials)
-		Dim sOther As Object
+		Dim oOtherItem As Object
 		Dim iMaxCounter As Long = 0
 		Dim iCounter As Long
 		Dim sCounter As String
-		For Each sOther In oCurrentItem.Parent.Items
-			If Left(sOther.Subject, Len(sInitials) + 2) = "[" & sInitials & "-" Then
-				sCounter = Right(sOther.Subject, Len(sOther.Subject) - Len(sInitials) - 2)
+		For Each oOtherItem In oCurrentItem.Parent.Items
+			If Left(oOtherItem.Subject, Len(sInitials) + 2) = "[" & sInitials & "-" Then
+				sCounter = Right(oOtherItem.Subject, Len(oOtherItem.Subject) - Len(sInitials) - 2)
 				sCounter = Left(sCounter, InStr(1, sCounter & "]", "]") - 1)
 				If IsNumeric(sCounter) Then
 					iCounter = CLng(sCounter)
