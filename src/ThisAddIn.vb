@@ -67,7 +67,6 @@ Partial Public NotInheritable Class ThisAddIn
 	Private Sub TraverseFoldersLauncher()
 		Dim oBgWorker As BackgroundWorker
 		oBgWorker = New BackgroundWorker
-		AddHandler oBgWorker.DoWork, AddressOf BgWorker_DoWork
 		AddHandler oBgWorker.ProgressChanged, AddressOf BgWorker_ProgressChanged
 		oBgWorker.WorkerReportsProgress = True
 		oStartUpWindow = New SingleLineWindow
